@@ -531,6 +531,80 @@ Partial Friend Class ChkXML
         mobjGenerateXml = Nothing
     End Function
 
+    '-----------------------------------------------------------------------------
+    '機能:  1ファイルの修正ファイル情報(operation・modified・重複参照)をチェック
+    '
+    '引数:  (In/Out) pcolModifiedPath ..... これまでのファイルで登録されたパス
+    '返り値:  True...  O.K.
+    '             False... エラー
+    '-----------------------------------------------------------------------------
+    Private Function CheckModifiedFileInfo(ByRef pobjTargetXml As MSXML2.DOMDocument60, _
+                                           ByRef pstrTargetXMLFileName As String, _
+                                           ByRef pobjGenerateXml As MSXML2.DOMDocument60, _
+                                           ByRef pcolModifiedPath As Scripting.Dictionary) As Boolean
+
+        Dim strFolder As String = Left(pstrTargetXMLFileName, InStrRev(pstrTargetXMLFileName, "\") - 1)
+        Dim objHrefCount As New Scripting.Dictionary    'このファイルでの参照回数
+        Dim objModified As MSXML2.IXMLDOMNode
+        Dim strOpe, strHref, strPath, strModified As String
+
+        CheckModifiedFileInfo = True
+
+        '前回のファイルで複数箇所から参照されていたパス
+        mobjSameHref_Old = mobjSameHref_New
+        mobjSameHref_New = New Scripting.Dictionary
+
+        pobjTargetXml.setProperty("SelectionNamespaces", "xmlns:u='universal' xmlns:xlink='http://www.w3.org/1999/xlink'")
+        For Each objDocContent As Object In pobjTargetXml.selectNodes("//u:doc-content")
+
+            strOpe = ""
+            If objDocContent.selectSingleNode(POS_NODE_POPERTY_OPE) IsNot Nothing Then strOpe = objDocContent.selectSingleNode(POS_NODE_POPERTY_OPE).text
+            strHref = ""
+            If Not IsDBNull(objDocContent.getAttribute(POS_ATTR_HREF)) Then strHref = objDocContent.getAttribute(POS_ATTR_HREF)
+            strPath = GetWellFormedPath(strFolder, strHref)
+            objModified = objDocContent.selectSingleNode(POS_NODE_POPERTY_MOD)
+            strModified = ""
+            If objModified IsNot Nothing Then strModified = objModified.text
+
+            Select Case strOpe
+                Case POS_ATTRVAL_NEW
+                    pcolModifiedPath.Item(strPath) = True
+                Case POS_ATTRVAL_APPEND, POS_ATTRVAL_REPLACE, POS_ATTRVAL_DELETE
+                    If objModified IsNot Nothing Then strModified = GetWellFormedPath(strFolder, strModified)
+                    'modified値が登録されたパスを指していない
+                    If objModified Is Nothing OrElse Not pcolModifiedPath.Exists(strModified) Then
+                        CheckModifiedFileInfo = False
+                        mclsLog.SetLogContent(LOG_NG_MODIFIED, ERRMSG_09_01 & ",xlink:href='" & strHref & "',modified='" & objModified?.text & "'", pstrTargetXMLFileName)
+                    End If
+                    If strOpe = POS_ATTRVAL_DELETE Then
+                        If pcolModifiedPath.Exists(strModified) Then pcolModifiedPath.Remove(strModified)
+                    Else
+                        '前回複数箇所から参照されていたファイルへのappend・replace
+                        If mobjSameHref_Old.Exists(strModified) Then
+                            CheckModifiedFileInfo = False
+                            mclsLog.SetLogContent(LOG_NG_MODIFIED, ERRMSG_09_04 & ",modified='" & objModified.text & "'", pstrTargetXMLFileName)
+                        End If
+                        pcolModifiedPath.Item(strPath) = True
+                    End If
+                Case Else
+                    CheckModifiedFileInfo = False
+                    mclsLog.SetLogContent(LOG_NG_MODIFIED, ERRMSG_09_02 & ",xlink:href='" & strHref & "',operation='" & strOpe & "'", pstrTargetXMLFileName)
+            End Select
+
+            '同一ファイルを複数箇所から参照
+            If strHref <> "" Then
+                objHrefCount.Item(strPath) = objHrefCount.Item(strPath) + 1
+                If objHrefCount.Item(strPath) = 2 Then
+                    CheckModifiedFileInfo = False
+                    mobjSameHref_New.Item(strPath) = True
+                    mclsLog.SetLogContent(LOG_NG_MODIFIED, ERRMSG_09_03 & ",xlink:href='" & strHref & "'", pstrTargetXMLFileName)
+                    If mobjSameHref_Old.Exists(strPath) Then mclsLog.SetLogContent(LOG_NG_MODIFIED, ERRMSG_09_05 & ",xlink:href='" & strHref & "'", pstrTargetXMLFileName)
+                End If
+            End If
+        Next
+
+    End Function
+
 #End Region
 
 End Class

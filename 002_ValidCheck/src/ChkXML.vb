@@ -228,6 +228,31 @@ Partial Friend Class ChkXML
     End Function
     '-----------------------------------------------------------------------------------
     '
+    '機能： パースエラーの内容(理由・行・位置・ファイル)
+    '
+    '-----------------------------------------------------------------------------------
+    Public Function GetErrorMessage(ByRef pobjParseError As MSXML2.IXMLDOMParseError) As String
+        Return Trim(Replace(Replace(pobjParseError.reason, vbCr, ""), vbLf, " ")) & " 行:" & pobjParseError.line & " 位置:" & pobjParseError.linepos & " ファイル:" & pobjParseError.url
+    End Function
+    '-----------------------------------------------------------------------------------
+    '
+    '機能： 相対パス(href・modified値)のフルパス("\"区切り、"."と".."を解決)
+    '
+    '-----------------------------------------------------------------------------------
+    Public Function GetWellFormedPath(ByVal pstrFolder As String, ByVal pstrRelativePath As String) As String
+        Dim lstPath As New List(Of String)
+
+        For Each strName As String In Split(Replace(pstrFolder & "\" & Trim(pstrRelativePath), "/", "\"), "\")
+            If strName = ".." Then
+                If lstPath.Count > 1 Then lstPath.RemoveAt(lstPath.Count - 1)
+            ElseIf strName <> "." AndAlso (strName <> "" OrElse lstPath.Count = 0) Then
+                lstPath.Add(strName)
+            End If
+        Next
+        Return Join(lstPath.ToArray(), "\")
+    End Function
+    '-----------------------------------------------------------------------------------
+    '
     '機能：　ファイル名に使用できない文字がないか
     ' チェック内容        　　　　　　　　　　　　　検証項目番号・結果
     '[検証②] ファイル名の文字チェック          '      8,1)-8の前半
@@ -422,6 +447,133 @@ CheckFileNameLangth_Exit:
         End If
 
         CheckChecksum = True
+    End Function
+    '-----------------------------------------------------------------------------------
+    '
+    '機能：　参照(index.xmlのleaf・jp-regional-index.xmlのdoc-contentのxlink:href)をチェック
+    '        削除情報はファイルを指さないため、ファイルのチェックは行わない
+    '        pstrPdfCheck "0"：PDF注釈チェックを実施
+    '
+    '-----------------------------------------------------------------------------------
+    Public Function CheckReference(ByRef pstrXMLFileName As String, ByVal plngKindOfXml As Integer, ByRef pstrPdfCheck As String) As Boolean
+        Dim objDoc As New MSXML2.DOMDocument60
+        Dim strFolder As String = Left(pstrXMLFileName, InStrRev(pstrXMLFileName, "\") - 1)
+        Dim strHref As String
+        Dim strErr As String = ""
+        Dim strFileSum As String = ""
+        Dim lngLength As Integer
+        Dim blnDelete As Boolean
+
+        objDoc.setProperty("ProhibitDTD", False)
+        objDoc.resolveExternals = False
+        objDoc.setProperty("SelectionNamespaces", "xmlns:u='universal' xmlns:xlink='http://www.w3.org/1999/xlink'")
+        If Not objDoc.load(pstrXMLFileName) Then Exit Function
+        CheckReference = True
+
+        For Each objNode As Object In objDoc.selectNodes(If(plngKindOfXml = XML_INDEX, "//" & POS_NODE_LEAF, "//" & POS_NODE_DOC_CONTENT))
+            If plngKindOfXml = XML_INDEX Then
+                '14.削除情報にリンク先が記載されている
+                If Not CheckDeleteFile(objNode) Then SetReferenceLog(LOG_NG_ENTATTR, ERRMSG_14_01 & "," & objNode.getAttribute(POS_ATTR_HREF), pstrXMLFileName, CheckReference)
+                blnDelete = Trim(objNode.getAttribute(POS_ATTR_OPE)) = POS_ATTRVAL_DELETE
+            Else
+                blnDelete = objNode.selectSingleNode(POS_NODE_POPERTY_OPE) IsNot Nothing AndAlso objNode.selectSingleNode(POS_NODE_POPERTY_OPE).text = POS_ATTRVAL_DELETE
+            End If
+            If blnDelete OrElse IsDBNull(objNode.getAttribute(POS_ATTR_HREF)) Then Continue For
+            strHref = Trim(objNode.getAttribute(POS_ATTR_HREF))
+
+            '3.ファイル名の文字
+            If Not CheckFileName_Str(strHref, strErr, "/") Then SetReferenceLog(LOG_NG_FILENAME, ERRMSG_03_01 & "," & strHref & "," & strErr, pstrXMLFileName, CheckReference)
+            '4.ファイル名・パスの長さ
+            Select Case CheckFileNameLangth(strHref, lngLength)
+                Case ERROR_LEN_FILEFOLDER
+                    SetReferenceLog(LOG_NG_FILENAME, ERRMSG_04_01 & "," & strHref & "," & lngLength, pstrXMLFileName, CheckReference)
+                Case ERROR_LEN_PATH
+                    SetReferenceLog(LOG_NG_FILENAME, ERRMSG_04_02 & "," & strHref & "," & lngLength, pstrXMLFileName, CheckReference)
+            End Select
+            '5.相対パス
+            If CheckFileName_Soutai(strHref, plngKindOfXml) = 0 Then SetReferenceLog(LOG_NG_HREFFILE, ERRMSG_05_01 & "," & strHref, pstrXMLFileName, CheckReference)
+            '6.存在
+            If Not CheckFileExists(strFolder, strHref) Then
+                SetReferenceLog(LOG_NG_FILEEXISTS, If(plngKindOfXml = XML_INDEX, ERRMSG_06_01, ERRMSG_06_02) & "," & strHref, pstrXMLFileName, CheckReference)
+                Continue For
+            End If
+            '7.容量
+            If Not CheckFileSize(strFolder, strHref) Then SetReferenceLog(LOG_NG_FILESIZE, ERRMSG_07_01 & "," & strHref, pstrXMLFileName, CheckReference)
+            '19.PDF注釈
+            If pstrPdfCheck = "0" AndAlso LCase(Right(strHref, 4)) = ".pdf" AndAlso Not CheckPdfAnnot(strFolder & "\" & strHref) Then SetReferenceLog(LOG_WARNING_PDFANNOT, ERRMSG_19_02 & "," & strHref, pstrXMLFileName, CheckReference)
+            '16.checksum
+            If plngKindOfXml = XML_INDEX AndAlso objNode.getAttribute(POS_ATTR_CSUMTYPE) & "" = VAL_MD5 Then
+                If Not CheckChecksum(strFolder, strHref, objNode.getAttribute(POS_ATTR_CSUM) & "", strFileSum) Then SetReferenceLog(LOG_NG_CHECKSUM, ERRMSG_16_01 & "," & strHref & "," & objNode.getAttribute(POS_ATTR_CSUM) & "," & strFileSum, pstrXMLFileName, CheckReference)
+            End If
+        Next
+
+        '16.index.xmlとindex-md5.txtのchecksum
+        If plngKindOfXml = XML_INDEX Then
+            Dim objStream As Scripting.TextStream = New Scripting.FileSystemObject().OpenTextFile(strFolder & "\" & INDEX_MD5)
+            Dim strSum As String = Trim(objStream.ReadLine())
+            objStream.Close()
+            If Not CheckChecksum(strFolder, INDEX, strSum, strFileSum) Then SetReferenceLog(LOG_NG_CHECKSUM, ERRMSG_16_01 & "," & INDEX & "," & strSum & "," & strFileSum, pstrXMLFileName, CheckReference)
+        End If
+    End Function
+    '-----------------------------------------------------------------------------------
+    '
+    '機能：　PDFに注釈がないか(Acrobatで開いて各ページの注釈数を数える)
+    '
+    '-----------------------------------------------------------------------------------
+    Private Function CheckPdfAnnot(ByRef pstrPath As String) As Boolean
+        Dim objPDDoc As Object = CreateObject("AcroExch.PDDoc")
+        Dim lngPage As Integer
+
+        CheckPdfAnnot = True
+        If objPDDoc.Open(Replace(pstrPath, "/", "\")) Then
+            For lngPage = 0 To objPDDoc.GetNumPages() - 1
+                If objPDDoc.AcquirePage(lngPage).GetNumAnnots() <> 0 Then CheckPdfAnnot = False
+            Next
+            objPDDoc.Close()
+        End If
+    End Function
+    Private Sub SetReferenceLog(ByVal plngKindOfLog As Integer, ByVal pstrLogContent As String, ByRef pstrXMLFileName As String, ByRef pblnRet As Boolean)
+        mclsLog.SetLogContent(plngKindOfLog, pstrLogContent, pstrXMLFileName)
+        pblnRet = False
+    End Sub
+    '-----------------------------------------------------------------------------------
+    '
+    '機能：　シーケンスフォルダ配下の実際のフォルダ名・ファイル名の文字をチェック
+    '
+    '-----------------------------------------------------------------------------------
+    Public Function CheckActualFileName(ByRef pstrSequenceFolder As String) As Boolean
+        Dim strLocal As String = ExtFile.LocalPath(pstrSequenceFolder)
+        Dim strPath As String
+        Dim strErr As String = ""
+        Dim astrEntry() As String = IO.Directory.GetFileSystemEntries(strLocal, "*", IO.SearchOption.AllDirectories)
+
+        CheckActualFileName = True
+        Array.Sort(astrEntry)
+        For Each strEntry As String In astrEntry
+            strPath = Replace(Mid(strEntry, Len(strLocal) + 2), IO.Path.DirectorySeparatorChar, "\")
+            If Not CheckFileName_Str(strPath, strErr, "\") Then
+                mclsLog.SetLogContent(LOG_NG_FILENAME, ERRMSG_03_02 & "," & strPath & "," & strErr, pstrSequenceFolder & "\" & strPath)
+                CheckActualFileName = False
+            End If
+        Next
+    End Function
+    '-----------------------------------------------------------------------------------
+    '
+    '機能：　content-blockの階層が呼び出し元のチェックできる深さに達しているか
+    '
+    '-----------------------------------------------------------------------------------
+    Public Function CheckContentBlockLevel(ByRef pstrXMLFileName As String) As Boolean
+        Dim objDoc As New MSXML2.DOMDocument60
+
+        CheckContentBlockLevel = True
+        objDoc.setProperty("ProhibitDTD", False)
+        objDoc.resolveExternals = False
+        objDoc.setProperty("SelectionNamespaces", "xmlns:u='universal' xmlns:xlink='http://www.w3.org/1999/xlink'")
+        If objDoc.load(pstrXMLFileName) AndAlso objDoc.selectNodes(POS_NODE_CONTBLOCK_LEVELCHECK).length <> 0 Then
+            mclsLog.SetLogContent(LOG_WARNING_CONTBLK, ERRMSG_14_08, pstrXMLFileName)
+            mclsLog.SetContentBlockReportMessage(True)
+            CheckContentBlockLevel = False
+        End If
     End Function
 
     Public Function CheckContentBlock(ByRef pstrTargetXMLFileName As String, ByRef pstrFirstXMLFileName As String, ByRef pstrBeforXMLFileName As String) As Boolean

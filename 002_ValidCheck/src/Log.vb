@@ -94,6 +94,70 @@ Partial Friend Class Log
         Return SetLogContent(plngKindOfLog, pstrLogContent, pstrFileName, Nothing)
     End Function
 
+    '=============================================
+    'ログ内容を設定(ライフサイクルの指定がなければファイルのパスから求める)
+    '=============================================
+    Public Function SetLogContent(ByRef plngKindOfLog As Integer, ByRef pstrLogContent As String, ByRef pstrFileName As String, ByRef pstrLifeCycle As String) As Boolean
+        Dim strLC As String = pstrLifeCycle
+
+        If plngKindOfLog = LOG_FATAL Then
+            mcolFatalError.Add(pstrLogContent)
+            Return True
+        End If
+
+        If strLC Is Nothing Then strLC = GetLifeCycle(pstrFileName)
+        If strLC = "" OrElse strLC = LIFECYCLE_ALL Then
+            mclsLogAll.SetLogContent(pstrLogContent)
+            Return True
+        End If
+
+        If Not mobjDicLogLifecycle.Exists(strLC) Then
+            Dim clsLog As New LogEachLifecycle
+            clsLog.SetLifeCycle(strLC)
+            mobjDicLogLifecycle.Add(strLC, clsLog)
+        End If
+        mobjDicLogLifecycle.Item(strLC).SetLogContent(pstrLogContent)
+        Return True
+    End Function
+
+    '=============================================
+    'レポート(CSV)を出力
+    '=============================================
+    Public Sub OutputReport(ByRef pstrReportPath As String)
+        Dim objLog As Scripting.TextStream
+        Dim astrLC() As Object = mobjDicLogLifecycle.Keys()
+        Dim lngWorst As Integer = mclsLogAll.GetWorstHandle(-1)
+        Dim strResult As String
+
+        Array.Sort(astrLC)
+        For Each strLC As String In astrLC
+            lngWorst = mobjDicLogLifecycle.Item(strLC).GetWorstHandle(lngWorst)
+        Next
+        If mcolFatalError.Count <> 0 Then
+            strResult = "システムエラー"
+        ElseIf lngWorst < 0 Then
+            strResult = "OK"
+        Else
+            strResult = LogEachLifecycle.HANDLE_ORDER(lngWorst)
+        End If
+
+        objLog = mobjFs.OpenTextFile(pstrReportPath, 2, True)
+        objLog.WriteLine("検証者," & mstrBase_Checker)
+        objLog.WriteLine("検証日," & mstrBase_Date)
+        objLog.WriteLine("eCTD受付番号," & mstrBase_ManageNum)
+        objLog.WriteLine("ライフサイクル," & mstrBase_LifeCycle)
+        objLog.WriteLine("バリデーション結果：," & strResult)
+        For Each strFatal As String In mcolFatalError
+            objLog.WriteLine(LIFECYCLE_ALL & "," & strFatal)
+        Next
+        mclsLogAll.OutputLog(objLog)
+        For Each strLC As String In astrLC
+            mobjDicLogLifecycle.Item(strLC).OutputLog(objLog)
+        Next
+        If mblnContentBlockLevelMessage Then OutputContentBlockReportMessage(objLog)
+        objLog.Close()
+    End Sub
+
     Public Function GetLifeCycle(ByRef pstrPath As String) As String
 
         'ライフサイクルの取得
