@@ -66,11 +66,16 @@ Friend Class Receipt
 
     ''' <summary>A one-page PDF, with a text annotation where asked.</summary>
     Friend Shared Function Pdf(annotated As Boolean) As String
-        Return "%PDF-1.4" & vbLf & "1 0 obj<</Type/Catalog/Pages 2 0 R>>endobj" & vbLf &
-            "2 0 obj<</Type/Pages/Kids[3 0 R]/Count 1>>endobj" & vbLf &
-            "3 0 obj<</Type/Page/Parent 2 0 R/MediaBox[0 0 100 100]" & If(annotated, "/Annots[4 0 R]", "") & ">>endobj" & vbLf &
-            "4 0 obj<</Type/Annot/Subtype/Text/Rect[10 10 20 20]/Contents(note)>>endobj" & vbLf &
-            "trailer<</Root 1 0 R>>" & vbLf & "%%EOF" & vbLf
+        Dim objects = {"<</Type/Catalog/Pages 2 0 R>>", "<</Type/Pages/Kids[3 0 R]/Count 1>>",
+            "<</Type/Page/Parent 2 0 R/MediaBox[0 0 100 100]" & If(annotated, "/Annots[4 0 R]", "") & ">>",
+            "<</Type/Annot/Subtype/Text/Rect[10 10 20 20]/Contents(note)>>"}
+        Dim body As New Text.StringBuilder("%PDF-1.4" & vbLf)
+        Dim xref = "xref" & vbLf & "0 5" & vbLf & "0000000000 65535 f " & vbLf
+        For i = 0 To 3
+            xref &= body.Length.ToString("0000000000") & " 00000 n " & vbLf
+            body.Append(i + 1 & " 0 obj" & objects(i) & "endobj" & vbLf)
+        Next
+        Return body.ToString() & xref & "trailer<</Size 5/Root 1 0 R>>" & vbLf & "startxref" & vbLf & body.Length & vbLf & "%%EOF" & vbLf
     End Function
 
     Friend Shared Function Md5Of(file As String) As String
@@ -101,7 +106,8 @@ Friend Class Receipt
             "[DTD]" & vbCrLf & "SystemDTDFolder=" & ProgramFolder & vbCrLf &
             "[Viewer]" & vbCrLf & "Path=" & toolFolder & "\report" & vbCrLf)
         Report = Path.Combine(Home, "report.csv")
-        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(ProgramFolder, "ValidCheck.exe") & """ ""tester|180309001|" & Folder & "|" & Report & "|" & pdfFlag & """") With {
+        ' The receipt folder goes with "\" separators, as the window program passes it.
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(ProgramFolder, "ValidCheck.exe") & """ ""tester|180309001|" & Folder.Replace("/", "\") & "|" & Report & "|" & pdfFlag & """") With {
             .UseShellExecute = False, .WorkingDirectory = ProgramFolder}
         info.EnvironmentVariables("USERPROFILE") = Home
         Using p = Process.Start(info)

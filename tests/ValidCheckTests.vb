@@ -126,7 +126,8 @@ Public Class ValidCheckTests
 
     <Fact>
     Public Sub LifecycleChecks()
-        Dim r As New Receipt(2)
+        Dim r As New Receipt(3)
+        Block(r, 2, "admin").@<info-type> = "x"
         Block(r, 0, "m1-13-05").Remove()
         Block(r, 0, "m1-13-03").Add(DocContent("", "delete", "old.pdf"))
         Block(r, 1, "m1-13-03").Add(DocContent("old.pdf", "new"))
@@ -137,7 +138,8 @@ Public Class ValidCheckTests
             deep = deep.Elements().Last()
         Next
         Dim report = r.Run()
-        Assert.Equal({"0000:08_09", "0001:14_08", "0001:08_01", "0001:08_03", "0001:08_04", "0001:10_01"}, Receipt.Found(report, "08_01", "08_03", "08_04", "08_09", "10_01", "14_08").Distinct())
+        Assert.Equal({"0000:08_09", "0001:14_08", "0001:08_01", "0001:08_03", "0001:08_04", "0001:10_01", "0002:08_02", "0002:08_03", "0002:08_04"},
+                     Receipt.Found(report, "08_01", "08_02", "08_03", "08_04", "08_09", "10_01", "14_08").Distinct())
         Assert.Contains("※ jp-regional-index.xmlに6階層以上のcontent-block構造が存在します。", report)
     End Sub
 
@@ -154,5 +156,14 @@ Public Class ValidCheckTests
                                     DocContent("a4.pdf", "append", "../../../0001/m1/jp/a2.pdf"))
         Dim report = r.Run()
         Assert.Equal({"0001:09_01", "0001:09_02", "0001:09_03", "0002:09_04", "0002:09_03", "0002:09_05", "0002:09_01"}, Receipt.Found(report, "09_01", "09_02", "09_03", "09_04", "09_05"))
+    End Sub
+
+    <Fact>
+    Public Sub PdfAnnotationCheck()
+        Dim r As New Receipt()
+        r.WriteFile(1, "m1/jp/a.pdf", Receipt.Pdf(True))
+        Dim report = r.Run("0")
+        Assert.Equal({"0001:19_02"}, Receipt.Found(report, "19_01", "19_02"))
+        Assert.EndsWith("MsgID:19_02,リーフPDFに注釈等が含まれています。,a.pdf", report.Single(Function(l) l.Contains("MsgID:19_02")))
     End Sub
 End Class

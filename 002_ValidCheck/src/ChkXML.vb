@@ -765,7 +765,7 @@ CheckAdminNode_Exit:
                 If Not objAttributes Is Nothing Then
                     For Each objAttirbute_First In objAttributes
                         Dim objAttirbute_targt As Object = objAttributes_First.nextNode()
-                        If objAttributes_First Is Nothing Then
+                        If objAttirbute_targt Is Nothing Then
                             CheckAllNode = False
                             GoTo CheckAllNode_Exit
                         End If
