@@ -10,9 +10,9 @@ Namespace IWshRuntimeLibrary
             Return v
         End Function
 
-        'ファイルをデスクトップの既定のプログラムに渡す
+        'ファイルをデスクトップの既定のプログラム(xdg-open)に渡す。Mono の Process.Start では文書を開けない
         Public Sub Run(ByVal Command As String)
-            Process.Start(Command)
+            Process.Start("xdg-open", """" & Command.Replace("\", "/") & """")
         End Sub
     End Class
 

@@ -7,8 +7,8 @@ Imports eCTDValidTool.My
 Friend Class frmMain
 	Inherits System.Windows.Forms.Form
 	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
-		' Opens manual.pdf from the program folder with its default viewer.
-		System.Diagnostics.Process.Start(My.Application.Info.DirectoryPath & "\manual.pdf")
+		' Opens manual.pdf from the program folder with its default viewer (Mono's Process.Start opens no document).
+		CreateObject("WScript.Shell").Run(IO.Path.Combine(My.Application.Info.DirectoryPath, "manual.pdf"))
    End Sub
 
    Private Sub Command2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command2.Click

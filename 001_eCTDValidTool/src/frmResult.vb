@@ -4,7 +4,7 @@ Friend Class frmResult
 	Inherits System.Windows.Forms.Form
 	
 	Private Sub Command1_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles Command1.Click
-        Process.Start(My.Application.Info.DirectoryPath & "\manual.pdf")
+        CreateObject("WScript.Shell").Run(IO.Path.Combine(My.Application.Info.DirectoryPath, "manual.pdf"))
 
     End Sub
 	
