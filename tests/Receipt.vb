@@ -14,7 +14,6 @@ Friend Class Receipt
     Friend ReadOnly Folder As String = Path.Combine(Home, "180309001")
     Friend ReadOnly Index As New List(Of XElement)
     Friend ReadOnly Regional As New List(Of XElement)
-    Friend Report As String
     ''' <summary>index-md5.txt contents to write instead of index.xml's MD5, by sequence.</summary>
     Friend ReadOnly IndexMd5 As New Dictionary(Of Integer, String)
 
@@ -105,15 +104,15 @@ Friend Class Receipt
             "[PathStruct]" & vbCrLf & "FileName=" & If(structFile, Path.Combine(ProgramFolder, "PathStruct.txt")) & vbCrLf &
             "[DTD]" & vbCrLf & "SystemDTDFolder=" & ProgramFolder & vbCrLf &
             "[Viewer]" & vbCrLf & "Path=" & toolFolder & "\report" & vbCrLf)
-        Report = Path.Combine(Home, "report.csv")
+        Dim report = Path.Combine(Home, "report.csv")
         ' The receipt folder goes with "\" separators, as the window program passes it.
-        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(ProgramFolder, "ValidCheck.exe") & """ ""tester|180309001|" & Folder.Replace("/", "\") & "|" & Report & "|" & pdfFlag & """") With {
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(ProgramFolder, "ValidCheck.exe") & """ ""tester|180309001|" & Folder.Replace("/", "\") & "|" & report & "|" & pdfFlag & """") With {
             .UseShellExecute = False, .WorkingDirectory = ProgramFolder}
         info.EnvironmentVariables("USERPROFILE") = Home
         Using p = Process.Start(info)
             p.WaitForExit()
         End Using
-        Return File.ReadAllText(Report).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Return File.ReadAllText(report).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
     End Function
 
     ''' <summary>The verdict of the report's バリデーション結果 line.</summary>
