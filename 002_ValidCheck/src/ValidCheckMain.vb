@@ -22,6 +22,7 @@ Module ValidCheckMain
         Dim colSeq As New Collection    'シーケンスフォルダ(0000から順に)
         Dim clsChk As New ChkXML
         Dim strErr As String
+        Dim strRegional As String
 
         Do While objFs.FolderExists(strFolder & "\" & Format(colSeq.Count, "0000"))
             colSeq.Add(strFolder & "\" & Format(colSeq.Count, "0000"))
@@ -42,12 +43,12 @@ Module ValidCheckMain
             strErr = ""
             If Not LogParseResult(clsChk.CheckBasic4Index(strFolder, strSeq & "\" & INDEX, strDTDFolder, strViewer, strErr), ERRMSG_02_01, ERRMSG_02_03, strErr, strSeq & "\" & INDEX, pclsLog) Then Exit Sub
             strErr = ""
-            If Not LogParseResult(clsChk.CheckBasic4Regional(strFolder, strSeq & "\" & REGIONAL_PATH & "\" & JP_REGIONAL_INDEX, strDTDFolder, strViewer, strErr), ERRMSG_02_02, ERRMSG_02_04, strErr, strSeq & "\" & REGIONAL_PATH & "\" & JP_REGIONAL_INDEX, pclsLog) Then Exit Sub
+            strRegional = strSeq & "\" & REGIONAL_PATH & "\" & JP_REGIONAL_INDEX
+            If Not LogParseResult(clsChk.CheckBasic4Regional(strFolder, strRegional, strDTDFolder, strViewer, strErr), ERRMSG_02_02, ERRMSG_02_04, strErr, strRegional, pclsLog) Then Exit Sub
         Next
 
         '3～19.参照のチェック、ライフサイクルのチェック
         Dim colRegional As New Collection   '各シーケンスのjp-regional-index.xml
-        Dim strRegional As String
         For Each strSeq As String In colSeq
             strRegional = strSeq & "\" & REGIONAL_PATH & "\" & JP_REGIONAL_INDEX
             clsChk.CheckReference(strSeq & "\" & INDEX, XML_INDEX, pastrArg(4))
