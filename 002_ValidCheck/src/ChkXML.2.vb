@@ -563,14 +563,12 @@ Partial Friend Class ChkXML
             If Not IsDBNull(objDocContent.getAttribute(POS_ATTR_HREF)) Then strHref = objDocContent.getAttribute(POS_ATTR_HREF)
             strPath = GetWellFormedPath(strFolder, strHref)
             objModified = objDocContent.selectSingleNode(POS_NODE_POPERTY_MOD)
-            strModified = ""
-            If objModified IsNot Nothing Then strModified = objModified.text
+            strModified = If(objModified Is Nothing, "", GetWellFormedPath(strFolder, objModified.text))
 
             Select Case strOpe
                 Case POS_ATTRVAL_NEW
                     pcolModifiedPath.Item(strPath) = True
                 Case POS_ATTRVAL_APPEND, POS_ATTRVAL_REPLACE, POS_ATTRVAL_DELETE
-                    If objModified IsNot Nothing Then strModified = GetWellFormedPath(strFolder, strModified)
                     'modified値が登録されたパスを指していない
                     If objModified Is Nothing OrElse Not pcolModifiedPath.Exists(strModified) Then
                         CheckModifiedFileInfo = False
