@@ -78,6 +78,16 @@ Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub SystemErrorIsShownAndEndsTheValidation()
+        WithProgram(Sub(r, w, program)
+                        ' index-md5.txt is a folder: ValidCheck reports システムエラー.
+                        File.Delete(Path.Combine(r.Seq(0), "index-md5.txt"))
+                        Directory.CreateDirectory(Path.Combine(r.Seq(0), "index-md5.txt"))
+                        Assert.Equal({"バリデーション中にシステムエラーが発生しました。", "0", "True", "True"}, w.ValidateToMessage("180309001", r.Folder.Replace("/", "\")))
+                    End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SecondStartEndsAtOnce()
         ' Started as the README says: Mono under the program's name, from the program folder.
         Dim start = Function() Process.Start(New ProcessStartInfo(Path.Combine(Receipt.ProgramFolder, "eCTDValidTool"), "eCTDValidTool.exe") With {
@@ -119,6 +129,29 @@ Public Class Window
                              Return {title, m.Visible.ToString(), r.Text, r.Label1.Text, r.Label3.Text,
                                      (r.Label3.ForeColor.ToArgb() = Color.Red.ToArgb()).ToString(), CStr(eCTDValidTool.modCommon.reportFile)}
                          End Function)
+    End Function
+
+    ''' <summary>Presses 検証 where it ends in a message box and closes that: its text, onValid, the result window's cursor the default one, main window shown.</summary>
+    Public Function ValidateToMessage(number As String, folder As String) As String()
+        OnProgram(Function()
+                      Dim m = eCTDValidTool.My.MyProject.Forms.frmMain
+                      m.Text1.Text = number
+                      m.Text2.Text = folder
+                      m.BeginInvoke(New MethodInvoker(AddressOf m.Command3.PerformClick))
+                      Return True
+                  End Function)
+        Dim box As Form = Nothing
+        For i = 1 To 600
+            box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+            If box IsNot Nothing Then Exit For
+            Thread.Sleep(100)
+        Next
+        Dim text = CStr(box.Invoke(Function()
+                                       box.Close()
+                                       Return box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
+                                   End Function))
+        Return OnProgram(Function() {text, CStr(eCTDValidTool.modCommon.onValid), (eCTDValidTool.My.MyProject.Forms.frmResult.Cursor = Cursors.Default).ToString(),
+                                     eCTDValidTool.My.MyProject.Forms.frmMain.Visible.ToString()})
     End Function
 
     ''' <summary>Presses 戻る: the main window shown, its inputs.</summary>

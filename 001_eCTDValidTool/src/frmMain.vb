@@ -121,7 +121,7 @@ Friend Class frmMain
     End If
     AcroApp1.Exit()
     AcroApp1 = Nothing
-    On Error GoTo 0
+    On Error GoTo hell
     If isExistAcro = True Then
 
       WshShell = CreateObject("WScript.Shell")
@@ -130,7 +130,7 @@ Friend Class frmMain
       ' The default value of the App Paths key holds the path of Acrobat.exe. A read failure
       ' leaves it empty, and that gets the same message as no Acrobat.
       cmdFilebody = WshShell.RegRead("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\Acrobat.exe\")
-      On Error GoTo 0
+      On Error GoTo hell
       If Not cmdFilebody = "" Then
 
         ' When CheckAcro is "1", the Acrobat version check is skipped.
@@ -279,7 +279,7 @@ Friend Class frmMain
 		On Error Resume Next
 		FSO.CreateFolder((USERPROFILE2 & "\report"))
 		FSO.CreateFolder((USERPROFILE2 & "\report\" & Text1.Text))
-        On Error GoTo 0
+        On Error GoTo hell
         Dim netUserName As Object = CreateObject("WScript.Network").UserName
     ' "/" and ":" cannot appear in file names, so they are replaced with "-" in the date and time.
     reportFile = USERPROFILE2 & "\report\" & Text1.Text & "\" & Replace(Today, "/", "-") & "_" & Replace(TimeOfDay, ":", "-") & ".csv"
@@ -304,7 +304,7 @@ Friend Class frmMain
     On Error Resume Next
     ' "????" matches every subfolder whose name is exactly four characters. Failures are ignored.
     FSO.DeleteFolder(USERPROFILE2 & "\report\" & eCTDNo & "\????", True)
-    On Error GoTo 0
+    On Error GoTo hell
 
     Dim tailMessage As String = "バリデーション結果：,"
     reportContents = String.Empty
@@ -312,6 +312,7 @@ Friend Class frmMain
     Dim reportData As Object = FSO.OpenTextFile(reportFile, 1)
 
     tempString = reportData.ReadAll
+    reportData.Close()
 
     ' A False return means the verdict could not be read from the report.
     If modCommon.divRange(tempString, tailMessage, vbCrLf, Result, reportContents, ValidMessage) = False Then
@@ -322,7 +323,6 @@ Friend Class frmMain
       ' &HFF is red in OLE (BGR) order, used for the "エラー" and "NG" verdicts.
       frmResult.Label3.ForeColor = System.Drawing.ColorTranslator.FromOle(&HFF&)
     End If
-    reportData.Close()
 
     Dim reportTitle1 As String = System.Configuration.ConfigurationManager.AppSettings("reportTitle")
     ' Rewrites the report with the configured title as its first line, followed by the original
@@ -343,6 +343,8 @@ Friend Class frmMain
     FSO = Nothing
     Exit Sub
 hell:
+    onValid = 0
+    frmResult.Cursor = System.Windows.Forms.Cursors.Default
     MsgBox(Err.Description)
   End Sub
 

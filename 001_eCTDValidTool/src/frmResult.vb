@@ -51,7 +51,7 @@ Friend Class frmResult
         If onValid Then
             ' Answering Yes stops the whole application at once through End; any other answer
             ' cancels this close.
-            If MsgBox("本当に検証ツールを終了してよろしいですか？", MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, My.Application.Info.Title) = MsgBoxResult.Yes Then End Else cancel = True
+            If MsgBox("本当に検証ツールを終了してよろしいですか？", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, My.Application.Info.Title) = MsgBoxResult.Yes Then End Else cancel = True
         End If
 		eventArgs.Cancel = cancel
 	End Sub
