@@ -122,6 +122,15 @@ Public Class ValidCheckTests
         Dim report = r.Run()
         Assert.Equal({"0000:16_01", "0000:06_01", "0000:14_01", "0000:16_01", "0000:06_02", "0000:07_01"}, Receipt.Found(report, "06_01", "06_02", "07_01", "14_01", "16_01"))
         Assert.Contains(report, Function(l) l.EndsWith("MsgID:16_01,記載されているchecksum値と実ファイルのchecksum値が異なります。,index.xml," & New String("1"c, 32) & "," & Receipt.Md5Of(Path.Combine(r.Seq(0), "index.xml"))))
+
+        ' A leaf without operation, in an index.xml that names no DTD, is no deleted entry.
+        r = New Receipt(1)
+        r.Index(0).<m2-common-technical-document-summaries>.<leaf>.First().@operation = Nothing
+        r.Run()
+        Dim index = Path.Combine(r.Seq(0), "index.xml")
+        File.WriteAllLines(index, File.ReadAllLines(index).Where(Function(l) Not l.StartsWith("<!DOCTYPE")))
+        r.WriteFile(0, "index-md5.txt", Receipt.Md5Of(index))
+        Assert.Equal({"全体:19_01", "全体:04_03"}, Receipt.Found(r.Run(rewrite:=False)))
     End Sub
 
     <Fact>

@@ -409,7 +409,7 @@ Partial Friend Class ChkXML
                     End If
 
                     '"operation"プロパティの値がdeleteである場合
-                    strFileLink = ".//u:doc-content[@xlink:href = '" & strDeleteFileName1 & "']"
+                    strFileLink = ".//u:doc-content[@xlink:href = " & If(InStr(strDeleteFileName1, "'") = 0, "'" & strDeleteFileName1 & "'", """" & strDeleteFileName1 & """") & "]"
                     ' If a deleted name is found again as an href, the whole check ends at once
                     ' and later deleted entries are not examined. Matches on modified values below
                     ' are all logged before returning.
@@ -458,7 +458,7 @@ Partial Friend Class ChkXML
 
         If pobjNodeLeaf Is Nothing Then Exit Function
 
-        If Trim(pobjNodeLeaf.getAttribute(ATTR_OPERATION)) = "delete" Then
+        If Trim(pobjNodeLeaf.getAttribute(ATTR_OPERATION) & "") = "delete" Then
             If Not (IsDBNull(pobjNodeLeaf.getAttribute(ATTR_XLINK_HREF))) Then
                 If Len(Trim(pobjNodeLeaf.getAttribute(ATTR_XLINK_HREF))) <> 0 Then
                     'リンク先が記録されている削除情報のとき
@@ -504,6 +504,7 @@ Partial Friend Class ChkXML
         ' Shared across all files, so entries recorded for one file carry over to the calls for
         ' later files.
         Dim colModifiedPath As New Scripting.Dictionary
+        Dim blnNG As Boolean    'いずれかのファイルでエラー
 
         ' Microsoft.VisualBasic.Collection is 1-based, hence 1 To Count.
         For intNum = 1 To pcolIndexFiles.Count
@@ -517,12 +518,12 @@ Partial Friend Class ChkXML
                     Continue For
                 End If
 
-                ' Each loaded file overwrites the result, so the value returned is that of the
-                ' last file that loaded. Earlier results are not kept, and if no file loads the
-                ' result stays False.
-                CheckModifiedFile = CheckModifiedFileInfo(mmobjTargetXml, _
+                ' Every loaded file is checked, and the result is True only when all of them
+                ' pass; if no file loads the result stays False.
+                blnNG = Not CheckModifiedFileInfo(mmobjTargetXml, _
                                                CStr(pcolIndexFiles.Item(intNum)), _
-                                               mobjGenerateXml, colModifiedPath)
+                                               mobjGenerateXml, colModifiedPath) Or blnNG
+                CheckModifiedFile = Not blnNG
 
             End With
         Next

@@ -474,7 +474,7 @@ CheckFileNameLangth_Exit:
             If plngKindOfXml = XML_INDEX Then
                 '14.削除情報にリンク先が記載されている
                 If Not CheckDeleteFile(objNode) Then SetReferenceLog(LOG_NG_ENTATTR, ERRMSG_14_01 & "," & objNode.getAttribute(POS_ATTR_HREF), pstrXMLFileName, CheckReference)
-                blnDelete = Trim(objNode.getAttribute(POS_ATTR_OPE)) = POS_ATTRVAL_DELETE
+                blnDelete = Trim(objNode.getAttribute(POS_ATTR_OPE) & "") = POS_ATTRVAL_DELETE
             Else
                 blnDelete = objNode.selectSingleNode(POS_NODE_POPERTY_OPE) IsNot Nothing AndAlso objNode.selectSingleNode(POS_NODE_POPERTY_OPE).text = POS_ATTRVAL_DELETE
             End If
