@@ -1,8 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Xml
-
 Partial Friend Class ChkXML
 
 #Region " 前部との比較 "
@@ -117,13 +115,13 @@ Partial Friend Class ChkXML
                                                 If strModifiedBefor <> strModifiedTarget Then
                                                     CheckM1Node_BeforXML = False
                                                     strMessage = "8,1)-9,NG,MsgID:08_07,第１部 XML インスタンスにおいて propertyが変更されています。,param='" & strParam & "',xlink:href='" & strHref & "'," & mobjPropertyTarget.getAttribute("name") & "='" & mobjPropertyTarget.Text & "'"
-                                                    Call Me.mclsLog.SetLogContent(18, strMessage, pstrTargetXMLFileName)
+                                                    Call Me.mclsLog.SetLogContent(LOG_NG_CONTBLK, strMessage, pstrTargetXMLFileName)
                                                 End If
                                             Else
                                                 If mobjPropertyBefor.Text <> mobjPropertyTarget.Text Then
                                                     CheckM1Node_BeforXML = False
                                                     strMessage = "8,1)-9,NG,MsgID:08_07,第１部 XML インスタンスにおいて propertyが変更されています。,param='" & strParam & "',xlink:href='" & strHref & "'," & mobjPropertyTarget.getAttribute("name") & "='" & mobjPropertyTarget.Text & "'"
-                                                    Call Me.mclsLog.SetLogContent(18, strMessage, pstrTargetXMLFileName)
+                                                    Call Me.mclsLog.SetLogContent(LOG_NG_CONTBLK, strMessage, pstrTargetXMLFileName)
                                                 End If
                                             End If
 
@@ -133,13 +131,13 @@ Partial Friend Class ChkXML
                                             If strModifiedBefor <> strModifiedTarget Then
                                                 CheckM1Node_BeforXML = False
                                                 strMessage = "8,1)-9,NG,MsgID:08_07,第１部 XML インスタンスにおいて propertyが変更されています。,param='" & strParam & "',xlink:href='" & strHref & "'," & mobjPropertyTarget.getAttribute("name") & "='" & mobjPropertyTarget.Text & "'"
-                                                Call Me.mclsLog.SetLogContent(18, strMessage, pstrTargetXMLFileName)
+                                                Call Me.mclsLog.SetLogContent(LOG_NG_CONTBLK, strMessage, pstrTargetXMLFileName)
                                             End If
                                         Else
                                             If mobjPropertyBefor.Text <> mobjPropertyTarget.Text Then
                                                 CheckM1Node_BeforXML = False
                                                 strMessage = "8,1)-9,NG,MsgID:08_07,第１部 XML インスタンスにおいて propertyが変更されています。,param='" & strParam & "',xlink:href='" & strHref & "'," & mobjPropertyTarget.getAttribute("name") & "='" & mobjPropertyTarget.Text & "'"
-                                                Call Me.mclsLog.SetLogContent(18, strMessage, pstrTargetXMLFileName)
+                                                Call Me.mclsLog.SetLogContent(LOG_NG_CONTBLK, strMessage, pstrTargetXMLFileName)
                                             End If
                                         End If
 
@@ -158,7 +156,7 @@ Partial Friend Class ChkXML
                             If mobjTitleBefor Is Nothing And mobjTitleTarget IsNot Nothing Then
                                 CheckM1Node_BeforXML = False
                                 strMessage = "8,1)-9,ワーニング,MsgID:08_08,第１部 XML インスタンスにおいて title要素が追加されています。,param='" & strParam & "',xlink:href='" & strHref & "'"
-                                Call Me.mclsLog.SetLogContent(34, strMessage, pstrTargetXMLFileName)
+                                Call Me.mclsLog.SetLogContent(LOG_WARNING_CONTBLK, strMessage, pstrTargetXMLFileName)
                             Else
                                 strTitleBefor = ""
                                 If mobjTitleBefor IsNot Nothing Then strTitleBefor = mobjTitleBefor.text
@@ -168,7 +166,7 @@ Partial Friend Class ChkXML
                                 If strTitleBefor <> strTitleTarget Then
                                     CheckM1Node_BeforXML = False
                                     strMessage = "8,1)-9,NG,MsgID:08_06,第１部 XML インスタンスにおいて titleが変更されています。,param='" & strParam & "',xlink:href='" & strHref & "'"
-                                    Call Me.mclsLog.SetLogContent(18, strMessage, pstrTargetXMLFileName)
+                                    Call Me.mclsLog.SetLogContent(LOG_NG_CONTBLK, strMessage, pstrTargetXMLFileName)
                                 End If
                             End If
 
@@ -292,7 +290,7 @@ Partial Friend Class ChkXML
                 'M1-13にcontent-block要素がない場合はエラー
                 CheckM1_13Node = False
                 strMessage = "8,1)-9,NG,MsgID:08_09,第１部 XML インスタンスにおいて「M1.13 その他」のcontent-block要素またはparam属性が不足しています。,param='" & arrParam(i) & "'"
-                Call Me.mclsLog.SetLogContent(18, strMessage, pstrTargetXMLFileName)
+                Call Me.mclsLog.SetLogContent(LOG_NG_CONTBLK, strMessage, pstrTargetXMLFileName)
             End If
         Next
 
@@ -415,7 +413,7 @@ Partial Friend Class ChkXML
                     ' are all logged before returning.
                     If pobjNodeM1_Target.selectNodes(strFileLink).length <> 0 Then
                         strMessage = "10,1)-8,NG,MsgID:10_01,前回削除されたファイルに関して、さらなる削除情報が記載されています。," & strDeleteFileName1
-                        Call Me.mclsLog.SetLogContent(13, strMessage, pstrTargetXMLFileName)
+                        Call Me.mclsLog.SetLogContent(LOG_NG_ENTATTR, strMessage, pstrTargetXMLFileName)
                         Return False
                     End If
 
@@ -427,7 +425,7 @@ Partial Friend Class ChkXML
                         'ターゲットのmodifiedプロパティの値を比較
                         If objNodeLeaf.text = strDeleteFileName1 Then
                             strMessage = "10,1)-8,NG,MsgID:10_01,前回削除されたファイルに関して、さらなる削除情報が記載されています。," & strDeleteFileName1
-                            Call Me.mclsLog.SetLogContent(13, strMessage, pstrTargetXMLFileName)
+                            Call Me.mclsLog.SetLogContent(LOG_NG_ENTATTR, strMessage, pstrTargetXMLFileName)
                             CheckDelInfo = False
                         End If
                     Next

@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports MSXML2
-Imports System.Runtime.InteropServices
 Imports System.Collections.Generic
 
 Partial Friend Class ChkXML
@@ -65,7 +64,7 @@ Partial Friend Class ChkXML
         '1-1-1.パース可否・DTDバージョンチェック
         '1-1-2.基本検証のチェック
         logClass.LogOutputMessage(fName, dName, "パース可否・DTDバージョンチェック - 開始")
-        Dim lngRetCode As Integer = 0
+        Dim lngRetCode As Integer = PARSE_OK
 
         'index.xmlをチェック
         Dim DOMDoc8_Index1, DOMDoc8_Index2 As MSXML2.DOMDocument60
@@ -83,30 +82,30 @@ Partial Friend Class ChkXML
         End If
 
         'Index.xmlの親フォルダにDTDをコピー
-        Dim strChangeCharForDTDCopy As String = Mid(pstrXMLFileName, Len(pstrTargetPath) + 2, 4) 'm1、m2、m3がセットされる
+        Dim strSequenceForDTDCopy As String = Mid(pstrXMLFileName, Len(pstrTargetPath) + 2, 4) 'シーケンスフォルダ名(0000等)がセットされる
         Dim strIndexFolder As String = Mid(pstrTargetPath, InStrRev(pstrTargetPath, "\") + 1)    'フォルダ名がセットされる
-        Dim strFileForDTDCopy As String = pstrViewerFolder & "\" & strIndexFolder & "\" & strChangeCharForDTDCopy
+        Dim strFolderForDTDCopy As String = pstrViewerFolder & "\" & strIndexFolder & "\" & strSequenceForDTDCopy
 
         ' Copy DTD (Windows 用)
         Try
-            logClass.LogOutputMessage(fName, dName, "DTDをコピー：コピー元[" & pstrSysDTDFolder & "\ich-ectd-3-2.dtd] " & "コピー先[" & strFileForDTDCopy & "\util\dtd]")
-            mclsExtFile.CopyFile(pstrSysDTDFolder & "\ich-ectd-3-2.dtd", strFileForDTDCopy & "\util\dtd")
+            logClass.LogOutputMessage(fName, dName, "DTDをコピー：コピー元[" & pstrSysDTDFolder & "\ich-ectd-3-2.dtd] " & "コピー先[" & strFolderForDTDCopy & "\util\dtd]")
+            mclsExtFile.CopyFile(pstrSysDTDFolder & "\ich-ectd-3-2.dtd", strFolderForDTDCopy & "\util\dtd")
 
             'index.xmlをコピー：コピー元 ⇒[チェック対象パス]、コピー先[実行ファイル配下\Viewer\フォルダ名]
-            logClass.LogOutputMessage(fName, dName, "index.xmlをコピー：コピー元[" & pstrXMLFileName & "] " & "コピー先[" & strFileForDTDCopy & "]")
-            mclsExtFile.CopyFile(pstrXMLFileName, strFileForDTDCopy)
+            logClass.LogOutputMessage(fName, dName, "index.xmlをコピー：コピー元[" & pstrXMLFileName & "] " & "コピー先[" & strFolderForDTDCopy & "]")
+            mclsExtFile.CopyFile(pstrXMLFileName, strFolderForDTDCopy)
 
         Catch ex As Exception
             logClass.LogOutputMessage(fName, dName, "「DTD」または「index.xml」のコピーに失敗")
             logClass.LogOutputMessage(fName, dName, ex.ToString)
-            lngRetCode = -1
+            lngRetCode = PARSE_DTD_NG
             Return lngRetCode
         End Try
 
         'XMLファイルを、MSXML2.DOMDocumentオブジェクトへ読込み
         DOMDoc8_Index2 = New MSXML2.DOMDocument60
         DOMDoc8_Index2.validateOnParse = True
-        strIndexFolder = strFileForDTDCopy & "\" & Mid(pstrXMLFileName, InStrRev(pstrXMLFileName, "\") + 1)
+        strIndexFolder = strFolderForDTDCopy & "\" & Mid(pstrXMLFileName, InStrRev(pstrXMLFileName, "\") + 1)
         DOMDoc8_Index2.setProperty("ProhibitDTD", False)    '空DTD指定を有効
         DOMDoc8_Index2.resolveExternals = True
         If DOMDoc8_Index2.load(strIndexFolder) = False Then
@@ -117,20 +116,20 @@ Partial Friend Class ChkXML
 
         '正常に動いた場合の処理
         If boolDOMDoc1 = True And boolDOMDoc2 = True Then
-            lngRetCode = 0
+            lngRetCode = PARSE_OK
         Else
             'DTDのロードが異常終了した場合
             If boolDOMDoc1 = True And boolDOMDoc2 = False Then
-                lngRetCode = -3
+                lngRetCode = PARSE_SYSTEM_ERROR
                 pstrErrorMessage = GetErrorMessage(DOMDoc8_Index2.parseError)
 
             ElseIf boolDOMDoc1 = False And boolDOMDoc2 = True Then
                 '指定XMLファイルの読込失敗
-                lngRetCode = -1
+                lngRetCode = PARSE_DTD_NG
                 pstrErrorMessage = GetErrorMessage(DOMDoc8_Index1.parseError)
 
             ElseIf boolDOMDoc1 = False And boolDOMDoc2 = False Then
-                lngRetCode = -2
+                lngRetCode = PARSE_SHINSEI_ERROR
                 pstrErrorMessage = GetErrorMessage(DOMDoc8_Index1.parseError)
 
             End If
@@ -149,7 +148,7 @@ Partial Friend Class ChkXML
     Public Function CheckBasic4Regional(ByRef pstrTargetPath As String, ByRef pstrXMLFileName As String, ByRef pstrSysDTDFolder As String, ByRef pstrViewerFolder As String, ByRef pstrErrorMessage As String) As Integer
         '1-1-1.パース可否・DTDバージョンチェック
         '1-1-2.基本検証のチェック
-        Dim lngRetCode As Integer = 0
+        Dim lngRetCode As Integer = PARSE_OK
 
         'index.xmlをチェック
         Dim DOMDoc8_Index1, DOMDoc8_Index2 As MSXML2.DOMDocument60
@@ -173,22 +172,22 @@ Partial Friend Class ChkXML
 
 
         'Index.xmlの親フォルダにDTDをコピー
-        Dim strChangeCharForDTDCopy As String = Mid(pstrXMLFileName, Len(pstrTargetPath) + 2, 4) 'm1、m2、m3がセットされる
+        Dim strSequenceForDTDCopy As String = Mid(pstrXMLFileName, Len(pstrTargetPath) + 2, 4) 'シーケンスフォルダ名(0000等)がセットされる
         Dim strIndexFolder As String = Mid(pstrTargetPath, InStrRev(pstrTargetPath, "\") + 1)    'フォルダ名がセットされる
-        Dim strFileForDTDCopy As String = pstrViewerFolder & "\" & strIndexFolder & "\" & strChangeCharForDTDCopy
+        Dim strFolderForDTDCopy As String = pstrViewerFolder & "\" & strIndexFolder & "\" & strSequenceForDTDCopy
         ' Copy DTD (Windows 用)
-        mclsExtFile.CopyFile(pstrSysDTDFolder & "\jp-regional-1-0.xsd", strFileForDTDCopy & "\util\dtd")
-        mclsExtFile.CopyFile(pstrSysDTDFolder & "\xlink.xsd", strFileForDTDCopy & "\util\dtd")
+        mclsExtFile.CopyFile(pstrSysDTDFolder & "\jp-regional-1-0.xsd", strFolderForDTDCopy & "\util\dtd")
+        mclsExtFile.CopyFile(pstrSysDTDFolder & "\xlink.xsd", strFolderForDTDCopy & "\util\dtd")
 
 
         'index.xmlをコピー：コピー元 ⇒[チェック対象パス]、コピー先[実行ファイル配下\Viewer\フォルダ名]
-        mclsExtFile.CopyFile(pstrXMLFileName, strFileForDTDCopy & "\m1\jp")
+        mclsExtFile.CopyFile(pstrXMLFileName, strFolderForDTDCopy & "\m1\jp")
 
 
         'XMLファイルを、MSXML2.DOMDocumentオブジェクトへ読込み
         DOMDoc8_Index2 = New MSXML2.DOMDocument60
         DOMDoc8_Index2.validateOnParse = True
-        strIndexFolder = strFileForDTDCopy & "\m1\jp" & "\" & Mid(pstrXMLFileName, InStrRev(pstrXMLFileName, "\") + 1)
+        strIndexFolder = strFolderForDTDCopy & "\m1\jp" & "\" & Mid(pstrXMLFileName, InStrRev(pstrXMLFileName, "\") + 1)
 
 
         DOMDoc8_Index2.setProperty("ProhibitDTD", False)    '空DTD指定を有効
@@ -204,19 +203,19 @@ Partial Friend Class ChkXML
 
         '正常に動いた場合の処理
         If boolDOMDoc1 = True And boolDOMDoc2 = True Then
-            lngRetCode = 0
+            lngRetCode = PARSE_OK
         Else
             'DTDのロードが異常終了した場合
             If boolDOMDoc1 = True And boolDOMDoc2 = False Then
-                lngRetCode = -3
+                lngRetCode = PARSE_SYSTEM_ERROR
                 pstrErrorMessage = GetErrorMessage(DOMDoc8_Index2.parseError)
             ElseIf boolDOMDoc1 = False And boolDOMDoc2 = True Then
                 '指定XMLファイルの読込失敗
-                lngRetCode = -1
+                lngRetCode = PARSE_DTD_NG
                 pstrErrorMessage = GetErrorMessage(DOMDoc8_Index1.parseError)
 
             ElseIf boolDOMDoc1 = False And boolDOMDoc2 = False Then
-                lngRetCode = -2
+                lngRetCode = PARSE_SHINSEI_ERROR
                 pstrErrorMessage = GetErrorMessage(DOMDoc8_Index1.parseError)
             End If
         End If
@@ -306,7 +305,7 @@ Partial Friend Class ChkXML
 
         Dim aryPath(), strPath As String
         If Len(pstrFileName) > LENGTH_PATHNAME Then
-            lngRet = -2  'パス名(含ファイル名)長OVER
+            lngRet = ERROR_LEN_PATH  'パス名(含ファイル名)長OVER
             plngErrorLength = Len(pstrFileName)
         Else
             Dim lngCnt As Integer
@@ -315,7 +314,7 @@ Partial Friend Class ChkXML
                 strPath = aryPath(lngCnt)
                 If Len(strPath) > LENGTH_FILENAME Then
 
-                    lngRet = -1  'ファイル名長OVER
+                    lngRet = ERROR_LEN_FILEFOLDER  'ファイル名長OVER
                     plngErrorLength = Len(strPath)
                     GoTo CheckFileNameLangth_Exit
                 End If
@@ -348,7 +347,7 @@ CheckFileNameLangth_Exit:
             'ファイル間の参照の場合
             lngRet = 0
         Else
-            If plngKindOfXml = 1 Then
+            If plngKindOfXml = XML_INDEX Then
                 If InStr(1, strFileName, "../../", CompareMethod.Text) = 1 Then
                     '相対パスのとき
                     'm1/$XX/$XX/ファイル間の参照の場合
@@ -382,13 +381,9 @@ CheckFileNameLangth_Exit:
         ' ・各リソースファイル（画像ファイル、PDFファイル、MPEGファイル等）
         'が実際に存在しているかをチェック
 
-        Dim bolExists As Boolean
-        Dim tempPathName As String
         Dim strNewPathName As String
 
-        tempPathName = pstrPath & "/" & pstrFileName
-
-        strNewPathName = Replace(tempPathName, "/", "\")
+        strNewPathName = Replace(pstrPath & "/" & pstrFileName, "/", "\")
 
         'ファイル名の末尾が「.」の場合は、NG
         If Right(strNewPathName, 1) = "." Then
@@ -396,9 +391,7 @@ CheckFileNameLangth_Exit:
             Exit Function
         End If
 
-        bolExists = mclsExtFile.CheckFileExists(strNewPathName)
-
-        CheckFileExists = bolExists
+        CheckFileExists = mclsExtFile.CheckFileExists(strNewPathName)
 
     End Function
     '-----------------------------------------------------------------------------------
@@ -411,17 +404,11 @@ CheckFileNameLangth_Exit:
     Private Function CheckFileSize(ByRef pstrPath As String, ByRef pstrFileName As String) As Boolean
         'ファイルサイズチェック
         'ファイルが登録数超過を超える大きさの場合NGとする。
-        Dim bolRet As Boolean
-        Dim tempPathName As String
         Dim strNewPathName As String
 
-        tempPathName = pstrPath & "/" & pstrFileName
+        strNewPathName = Replace(pstrPath & "/" & pstrFileName, "/", "\")
 
-        strNewPathName = Replace(tempPathName, "/", "\")
-
-        bolRet = mclsExtFile.CheckFileSize(strNewPathName)
-
-        CheckFileSize = bolRet
+        CheckFileSize = mclsExtFile.CheckFileSize(strNewPathName)
 
     End Function
     '-----------------------------------------------------------------------------------
@@ -432,12 +419,10 @@ CheckFileNameLangth_Exit:
     Private Function CheckChecksum(ByRef pstrPath As String, ByRef pstrFileName As String, ByRef pstrChecksum As String, ByRef pstrFileChecksum As String) As Boolean
         'チェックサムをチェック
         '<md5></md5>タグに記載されているチェックサムを計算した値と比較して異なればNG
-        Dim tempPathName As String
         Dim strNewPathName As String
 
         '実際のファイルからチェックサムを計算
-        tempPathName = pstrPath & "/" & pstrFileName
-        strNewPathName = Replace(tempPathName, "/", "\")
+        strNewPathName = Replace(pstrPath & "/" & pstrFileName, "/", "\")
 
         pstrFileChecksum = mclsMD5.DigestFileToHexStr(strNewPathName)
 

@@ -236,7 +236,6 @@ Public Const POS_NODE_POPERTY_LNG As String = "u:property[@name = 'lang']"
         Dim reval As Integer
         Dim strFilePath As String
         Dim fs As New Scripting.FileSystemObject
-        Dim temp As String
 
         ' The ini beside the executable takes priority. The profile copy is read only when that
         ' file does not exist, not when a key is missing from it.
@@ -249,8 +248,7 @@ Public Const POS_NODE_POPERTY_LNG As String = "u:property[@name = 'lang']"
             End If
         Else
             ' The fallback path is %USERPROFILE%\eCTD検証ツール\ValidCheck.ini.
-            temp = Environ("USERPROFILE")
-            strFilePath = temp & "\" & ECTDVALIDTOOL_FOLDER_NAME & "\" & INI_FILENAME
+            strFilePath = Environ("USERPROFILE") & "\" & ECTDVALIDTOOL_FOLDER_NAME & "\" & INI_FILENAME
             reval = GetPrivateProfileString(pstrSection, pstrKey, "", tsb, INI_STRLEN, strFilePath)
             If reval <> 0 Then
                 Return tsb.ToString()
