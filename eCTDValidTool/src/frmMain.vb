@@ -34,20 +34,20 @@ Friend Class frmMain
       Dim ValidMessage As String = String.Empty
       Dim Result As String = String.Empty
       Dim noFolder As Boolean
-      On Error GoTo hell
+      On Error GoTo ErrorHandler
     Dim FSO As IWshRuntimeLibrary.FileSystemObject = New IWshRuntimeLibrary.FileSystemObject
       If FSO.FolderExists(Text2.Text) = False Then
-         MsgBox("入力eCTD受付番号フォルダが見つかりません。以下を確認してから検証を開始してください。" & vbCrLf & "　・入力eCTD受付番号フォルダが存在すること" & vbCrLf & "　・入力eCTD受付番号フォルダに読み取り権限があること", 16)
+         MsgBox("入力eCTD受付番号フォルダが見つかりません。以下を確認してから検証を開始してください。" & vbCrLf & "　・入力eCTD受付番号フォルダが存在すること" & vbCrLf & "　・入力eCTD受付番号フォルダに読み取り権限があること", MsgBoxStyle.Critical)
          Exit Sub
       End If
       ' The receipt number must equal the last folder name, so C:\ectd\180309001 requires receipt
       ' number 180309001.
       If Text1.Text <> FSO.GetBaseName(Text2.Text) Then
-         MsgBox("eCTD受付番号と入力eCTD受付番号フォルダの最下位のフォルダ名が一致しません。", 16)
+         MsgBox("eCTD受付番号と入力eCTD受付番号フォルダの最下位のフォルダ名が一致しません。", MsgBoxStyle.Critical)
       End If
       If Text1.Text <> FSO.GetBaseName(Text2.Text) Then Exit Sub
       If InStr(Text1.Text, " ") <> 0 Then
-         MsgBox("eCTD受付番号にスペースが含まれています。", 16)
+         MsgBox("eCTD受付番号にスペースが含まれています。", MsgBoxStyle.Critical)
       End If
       If InStr(Text1.Text, " ") <> 0 Then Exit Sub
       Dim seq1 As Object
@@ -59,12 +59,10 @@ Friend Class frmMain
             noFolder = True
          ElseIf noFolder = True Or seq1 = 0 Then
             Dim seq As String = Format(seq1, "0000")
-            MsgBox("入力eCTD受付番号フォルダ直下に" & seq & "フォルダが見つかりません。以下を確認してから検証を開始してください。" & vbCrLf & "　・" & seq & "フォルダが存在すること" & vbCrLf & "　・" & seq & "フォルダに読み取り権限があること", 16)
+            MsgBox("入力eCTD受付番号フォルダ直下に" & seq & "フォルダが見つかりません。以下を確認してから検証を開始してください。" & vbCrLf & "　・" & seq & "フォルダが存在すること" & vbCrLf & "　・" & seq & "フォルダに読み取り権限があること", MsgBoxStyle.Critical)
             Exit Sub
          End If
       Next seq1
-    Dim oldFolder As String = CurDir() & "\eCTDValidTool.exe"
-
     Dim exitAcrMSG As String = "このコンピュータには Adobe Acrobat がインストールされていないため、PDF 注釈チェック機能を使用することができません。" & vbCrLf & vbCrLf & "PDF 注釈チェック機能を使用するためには、サポート対象のAdobe Acrobat をインストールしてください。" & vbCrLf & "（正式サポートは、Adobe Acrobat Standard DC(Classic)(日本語版)以上です。）" & vbCrLf & vbCrLf & vbCrLf & "PDF 注釈チェック以外の検証を開始しますか？"
 
     Dim confMSG As String = "PDF 注釈チェック機能を使用すると、ファイルサイズ等により検証に時間がかかる場合があります。" & vbCrLf & vbCrLf & "PDF注釈チェックを実行しますか？" & vbCrLf & vbCrLf & vbCrLf & "PDF 注釈チェックを実行して検証を開始する場合は「はい」を、" & vbCrLf & vbCrLf & "PDF 注釈チェックを実行せずに検証を開始する場合は「いいえ」を、" & vbCrLf & vbCrLf & "検証を中止する場合は「キャンセル」をクリックしてください。"
@@ -72,33 +70,29 @@ Friend Class frmMain
     Dim exitAcrMSG2 As String = "eCTD 検証ツールは、Adobe Acrobat Standard DC(Classic)(日本語版)以上 をサポート対象としています。" & vbCrLf & vbCrLf & "ご使用のバージョンはPDF注釈チェック機能を使用することができません。" & vbCrLf & "PDF注釈チェック機能を使用するためには、Adobe Acrobat Standard DC(Classic)(日本語版)以上 をインストールしてください。" & vbCrLf & vbCrLf & vbCrLf & "PDF 注釈チェック以外の検証を開始しますか？"
 
     Dim OSVal As String = modCommon.GetOSType()
-    Dim noRUN As String
-    Dim USERPROFILE2 As Object
-    Dim WshShell, FSOL, cmdFilebody As Object
-    Dim AcroParh As String
+    Dim checkExec As String
+    Dim toolFolder As Object
+    Dim WshShell, FSOL, acrobatPath As Object
+    Dim pdfCheck As String
     Dim isExistAcro As Boolean
     Dim USERPROFILE As Object
     USERPROFILE = Environ("USERPROFILE")
-    USERPROFILE2 = USERPROFILE & "\eCTD検証ツール"
-    If FSO.FolderExists(USERPROFILE2) = False Then FSO.CreateFolder(USERPROFILE2)
-    Dim excel_temp3 As String = "PDFCheck"
-    Dim excel_temp4 As String = "CheckExec"
-    Dim pdfCheckExec As Object = modCommon.GetIniFileData(excel_temp3, excel_temp4)
+    toolFolder = USERPROFILE & "\" & ECTDVALIDTOOL_FOLDER_NAME
+    If FSO.FolderExists(toolFolder) = False Then FSO.CreateFolder(toolFolder)
+    Dim pdfCheckExec As Object = modCommon.GetIniFileData("PDFCheck", "CheckExec")
     If Len(pdfCheckExec) = 0 Then pdfCheckExec = "2"
-    Dim acrovar_temp1 As String = "ACRO_VARCheck"
-    Dim acrovar_temp2 As String = "CheckAcro"
-    Dim CheckAcro As String = modCommon.GetIniFileData(acrovar_temp1, acrovar_temp2)
+    Dim CheckAcro As String = modCommon.GetIniFileData("ACRO_VARCheck", "CheckAcro")
     If Len(CheckAcro) = 0 Then CheckAcro = "0"
     ' Mode 2 with create set to True rewrites the file in full on every run. CheckExec falls back
     ' to "2" and CheckAcro to "0" when the settings are empty.
-    With FSO.OpenTextFile(USERPROFILE2 & "\ValidCheck.ini", 2, True)
+    With FSO.OpenTextFile(toolFolder & "\" & INI_FILENAME, 2, True)
       .WriteLine("[PathStruct]")
-      .WriteLine("FileName=" & My.Application.Info.DirectoryPath & "\PathStruct.txt")
+      .WriteLine("FileName=" & My.Application.Info.DirectoryPath & "\" & INI_PATHSTRUCT_FILENAME)
       .WriteLine("[DTD]")
-      .WriteLine("Version = 3.2")
+      .WriteLine("Version = " & INI_DTD_VERSION)
       .WriteLine("SystemDTDFolder=" & My.Application.Info.DirectoryPath)
       .WriteLine("[Viewer]")
-      .WriteLine("Path=" & USERPROFILE2 & "\report")
+      .WriteLine("Path=" & toolFolder & "\report")
       .WriteLine("[PDFCheck]")
       .WriteLine("CheckExec=" & pdfCheckExec)
       .WriteLine("[ACRO_VARCheck]")
@@ -107,7 +101,7 @@ Friend Class frmMain
     End With
 
     isExistAcro = True
-    AcroParh = ""
+    pdfCheck = ""
     Dim AcroApp1 As Acrobat.CAcroApp
     On Error Resume Next
 
@@ -117,11 +111,11 @@ Friend Class frmMain
     If Err.Number = 429 Then
       isExistAcro = False
       If MsgBox(exitAcrMSG, MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "PDF 注釈チェック") = MsgBoxResult.No Then Exit Sub
-      AcroParh = "1"
+      pdfCheck = PDF_CHECK_FALSE
     End If
     AcroApp1.Exit()
     AcroApp1 = Nothing
-    On Error GoTo hell
+    On Error GoTo ErrorHandler
     If isExistAcro = True Then
 
       WshShell = CreateObject("WScript.Shell")
@@ -129,46 +123,42 @@ Friend Class frmMain
       On Error Resume Next
       ' The default value of the App Paths key holds the path of Acrobat.exe. A read failure
       ' leaves it empty, and that gets the same message as no Acrobat.
-      cmdFilebody = WshShell.RegRead("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\Acrobat.exe\")
-      On Error GoTo hell
-      If Not cmdFilebody = "" Then
+      acrobatPath = WshShell.RegRead(ACRO_REG_KEY)
+      On Error GoTo ErrorHandler
+      If Not acrobatPath = "" Then
 
         ' When CheckAcro is "1", the Acrobat version check is skipped.
         If CheckAcro = "1" Then
 
-          Dim excel_temp1 As String = "PDFCheck"
-          Dim excel_temp2 As String = "CheckExec"
-
-          ' AcroParh "0" runs the annotation check and "1" skips it. CheckExec "1" always runs it,
+          ' pdfCheck "0" runs the annotation check and "1" skips it. CheckExec "1" always runs it,
           ' "3" never does, any other value asks, and an empty value skips it.
-          noRUN = modCommon.GetIniFileData(excel_temp1, excel_temp2)
-          If Not Len(noRUN) = 0 Then
-            If noRUN = "1" Then
-              AcroParh = "0"
+          checkExec = modCommon.GetIniFileData("PDFCheck", "CheckExec")
+          If Not Len(checkExec) = 0 Then
+            If checkExec = "1" Then
+              pdfCheck = PDF_CHECK_TRUE
             Else
-              If noRUN = "3" Then
-                AcroParh = "1"
+              If checkExec = "3" Then
+                pdfCheck = PDF_CHECK_FALSE
               Else
-                Dim rec As Short
-                ' MsgBox returns 6 for Yes, 7 for No and 2 for Cancel. DefaultButton3 makes Cancel
-                ' the default.
-                rec = CShort(MsgBox(confMSG, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton3, "PDF 注釈チェック"))
-                If rec = 6 Then
-                  AcroParh = "0"
+                Dim rec As MsgBoxResult
+                ' DefaultButton3 makes Cancel the default.
+                rec = MsgBox(confMSG, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton3, "PDF 注釈チェック")
+                If rec = MsgBoxResult.Yes Then
+                  pdfCheck = PDF_CHECK_TRUE
                 Else
-                  If rec = 7 Then
-                    AcroParh = "1"
-                  ElseIf rec = 2 Then
+                  If rec = MsgBoxResult.No Then
+                    pdfCheck = PDF_CHECK_FALSE
+                  ElseIf rec = MsgBoxResult.Cancel Then
                     Exit Sub
                   End If
                 End If
               End If
             End If
           Else
-            AcroParh = "1"
+            pdfCheck = PDF_CHECK_FALSE
           End If
         Else
-          Dim verAcro As Object = FSOL.GetFileVersion(cmdFilebody)
+          Dim verAcro As Object = FSOL.GetFileVersion(acrobatPath)
 
           ' The major version is the first dot-separated part, so "15.23.20053.211" gives 15, and
           ' 15 or higher is accepted.
@@ -176,96 +166,90 @@ Friend Class frmMain
 
           If OSVal = "8.1" And acrobatMajorVer >= 15 Then
 
-            Dim excel_temp1 As String = "PDFCheck"
-            Dim excel_temp2 As String = "CheckExec"
 
-            noRUN = modCommon.GetIniFileData(excel_temp1, excel_temp2)
-            If Not Len(noRUN) = 0 Then
-              If noRUN = "1" Then
-                AcroParh = "0"
+            checkExec = modCommon.GetIniFileData("PDFCheck", "CheckExec")
+            If Not Len(checkExec) = 0 Then
+              If checkExec = "1" Then
+                pdfCheck = PDF_CHECK_TRUE
               Else
-                If noRUN = "3" Then
-                  AcroParh = "1"
+                If checkExec = "3" Then
+                  pdfCheck = PDF_CHECK_FALSE
                 Else
-                  Dim rec As Short
-                  rec = CShort(MsgBox(confMSG, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton3, "PDF 注釈チェック"))
-                  If rec = 6 Then
-                    AcroParh = "0"
+                  Dim rec As MsgBoxResult
+                  rec = MsgBox(confMSG, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton3, "PDF 注釈チェック")
+                  If rec = MsgBoxResult.Yes Then
+                    pdfCheck = PDF_CHECK_TRUE
                   Else
-                    If rec = 7 Then
-                      AcroParh = "1"
-                    ElseIf rec = 2 Then
+                    If rec = MsgBoxResult.No Then
+                      pdfCheck = PDF_CHECK_FALSE
+                    ElseIf rec = MsgBoxResult.Cancel Then
                       Exit Sub
                     End If
                   End If
                 End If
               End If
             Else
-              AcroParh = "1"
+              pdfCheck = PDF_CHECK_FALSE
             End If
           ElseIf OSVal = "10" And acrobatMajorVer >= 15 Then
-            Dim excel_temp1 As String = "PDFCheck"
-            Dim excel_temp2 As String = "CheckExec"
-            noRUN = modCommon.GetIniFileData(excel_temp1, excel_temp2)
-            If Not Len(noRUN) = 0 Then
-              If noRUN = "1" Then
-                AcroParh = "0"
+            checkExec = modCommon.GetIniFileData("PDFCheck", "CheckExec")
+            If Not Len(checkExec) = 0 Then
+              If checkExec = "1" Then
+                pdfCheck = PDF_CHECK_TRUE
               Else
-                If noRUN = "3" Then
-                  AcroParh = "1"
+                If checkExec = "3" Then
+                  pdfCheck = PDF_CHECK_FALSE
                 Else
-                  Dim rec As Short
-                  rec = CShort(MsgBox(confMSG, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton3, "PDF 注釈チェック"))
-                  If rec = 6 Then
-                    AcroParh = "0"
+                  Dim rec As MsgBoxResult
+                  rec = MsgBox(confMSG, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton3, "PDF 注釈チェック")
+                  If rec = MsgBoxResult.Yes Then
+                    pdfCheck = PDF_CHECK_TRUE
                   Else
-                    If rec = 7 Then
-                      AcroParh = "1"
-                    ElseIf rec = 2 Then
+                    If rec = MsgBoxResult.No Then
+                      pdfCheck = PDF_CHECK_FALSE
+                    ElseIf rec = MsgBoxResult.Cancel Then
                       Exit Sub
                     End If
                   End If
                 End If
               End If
             Else
-              AcroParh = "1"
+              pdfCheck = PDF_CHECK_FALSE
             End If
           ElseIf (OSVal <> "8.1" Or OSVal <> "10") And acrobatMajorVer >= 15 Then
-            Dim excel_temp1 As String = "PDFCheck"
-            Dim excel_temp2 As String = "CheckExec"
 
-            noRUN = modCommon.GetIniFileData(excel_temp1, excel_temp2)
-            If Not Len(noRUN) = 0 Then
-              If noRUN = "1" Then
-                AcroParh = "0"
+            checkExec = modCommon.GetIniFileData("PDFCheck", "CheckExec")
+            If Not Len(checkExec) = 0 Then
+              If checkExec = "1" Then
+                pdfCheck = PDF_CHECK_TRUE
               Else
-                If noRUN = "3" Then
-                  AcroParh = "1"
+                If checkExec = "3" Then
+                  pdfCheck = PDF_CHECK_FALSE
                 Else
-                  Dim rec As Short
-                  rec = CShort(MsgBox(confMSG, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton3, "PDF 注釈チェック"))
-                  If rec = 6 Then
-                    AcroParh = "0"
+                  Dim rec As MsgBoxResult
+                  rec = MsgBox(confMSG, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton3, "PDF 注釈チェック")
+                  If rec = MsgBoxResult.Yes Then
+                    pdfCheck = PDF_CHECK_TRUE
                   Else
-                    If rec = 7 Then
-                      AcroParh = "1"
-                    ElseIf rec = 2 Then
+                    If rec = MsgBoxResult.No Then
+                      pdfCheck = PDF_CHECK_FALSE
+                    ElseIf rec = MsgBoxResult.Cancel Then
                       Exit Sub
                     End If
                   End If
                 End If
               End If
             Else
-              AcroParh = "1"
+              pdfCheck = PDF_CHECK_FALSE
             End If
           Else
             If MsgBox(exitAcrMSG2, MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "PDF 注釈チェック") = MsgBoxResult.No Then Exit Sub
-            AcroParh = "1"
+            pdfCheck = PDF_CHECK_FALSE
           End If
         End If
       Else
         If MsgBox(exitAcrMSG, MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "PDF 注釈チェック") = MsgBoxResult.No Then Exit Sub
-        AcroParh = "1"
+        pdfCheck = PDF_CHECK_FALSE
       End If
       WshShell = Nothing
       FSOL = Nothing
@@ -277,15 +261,15 @@ Friend Class frmMain
 		' onValid is 1 only while validation runs and is reset to 0 once the report has been read.
 		onValid = 1
 		On Error Resume Next
-		FSO.CreateFolder((USERPROFILE2 & "\report"))
-		FSO.CreateFolder((USERPROFILE2 & "\report\" & Text1.Text))
-        On Error GoTo hell
+		FSO.CreateFolder((toolFolder & "\report"))
+		FSO.CreateFolder((toolFolder & "\report\" & Text1.Text))
+        On Error GoTo ErrorHandler
         Dim netUserName As Object = CreateObject("WScript.Network").UserName
     ' "/" and ":" cannot appear in file names, so they are replaced with "-" in the date and time.
-    reportFile = USERPROFILE2 & "\report\" & Text1.Text & "\" & Replace(Today, "/", "-") & "_" & Replace(TimeOfDay, ":", "-") & ".csv"
+    reportFile = toolFolder & "\report\" & Text1.Text & "\" & Replace(Today, "/", "-") & "_" & Replace(TimeOfDay, ":", "-") & ".csv"
     ' The five values are joined with "|" in this order: user, receipt number, folder, report
-    ' path, AcroParh.
-    Shell("ValidCheck.exe " & netUserName & "|" & eCTDNo & "|" & folderName & "|" & reportFile & "|" & AcroParh)
+    ' path, pdfCheck.
+    Shell("ValidCheck.exe " & netUserName & "|" & eCTDNo & "|" & folderName & "|" & reportFile & "|" & pdfCheck)
     Dim waitTime As Object
 
     ' Polls once a second for up to 86400 seconds. DoEvents keeps the forms responsive. Setting
@@ -303,8 +287,8 @@ Friend Class frmMain
 
     On Error Resume Next
     ' "????" matches every subfolder whose name is exactly four characters. Failures are ignored.
-    FSO.DeleteFolder(USERPROFILE2 & "\report\" & eCTDNo & "\????", True)
-    On Error GoTo hell
+    FSO.DeleteFolder(toolFolder & "\report\" & eCTDNo & "\????", True)
+    On Error GoTo ErrorHandler
 
     Dim tailMessage As String = "バリデーション結果：,"
     reportContents = String.Empty
@@ -324,11 +308,11 @@ Friend Class frmMain
       frmResult.Label3.ForeColor = System.Drawing.ColorTranslator.FromOle(&HFF&)
     End If
 
-    Dim reportTitle1 As String = System.Configuration.ConfigurationManager.AppSettings("reportTitle")
+    Dim reportTitle As String = System.Configuration.ConfigurationManager.AppSettings("reportTitle")
     ' Rewrites the report with the configured title as its first line, followed by the original
     ' contents.
     reportData = FSO.OpenTextFile(reportFile, 2)
-    reportData.WriteLine(reportTitle1 & vbCrLf & tempString)
+    reportData.WriteLine(reportTitle & vbCrLf & tempString)
     reportData.Close()
     onValid = 0
 		'-- frmResult の項目設定
@@ -342,7 +326,7 @@ Friend Class frmMain
     Hide()
     FSO = Nothing
     Exit Sub
-hell:
+ErrorHandler:
     onValid = 0
     frmResult.Cursor = System.Windows.Forms.Cursors.Default
     MsgBox(Err.Description)

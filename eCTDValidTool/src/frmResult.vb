@@ -47,7 +47,6 @@ Friend Class frmResult
 	    Private Sub frmResult_FormClosing(ByVal eventSender As Object, ByVal eventArgs As FormClosingEventArgs) Handles MyBase.FormClosing
         ' Starting from the incoming Cancel keeps an earlier cancellation when onValid is false.
         Dim cancel As Boolean = eventArgs.Cancel
-        Dim CloseReason As System.Windows.Forms.CloseReason = eventArgs.CloseReason
         If onValid Then
             ' Answering Yes stops the whole application at once through End; any other answer
             ' cancels this close.

@@ -37,7 +37,7 @@ Module modCommon
     Public Const ECTDVALIDTOOL_FOLDER_NAME As String = "eCTD検証ツール"
     Public onValid, eCTDNo, folderName, reportFile
     ''' <summary>
-    ''' Result of comparison of javascript file
+    ''' ValidCheck's PDF annotation check flag: run it / skip it
     ''' </summary>
     Public Const PDF_CHECK_TRUE As String = "0"
     Public Const PDF_CHECK_FALSE As String = "1"
@@ -133,9 +133,8 @@ Module modCommon
                                    ByRef pstrKey As String) As String
 
         Dim lngStringLength As Integer
-        ' The capacity must stay in step with the 1024 passed as nSize; longer values come back
-        ' cut short.
-        Dim strBuf As New StringBuilder(1024)
+        ' The capacity is the INI_STRLEN passed as nSize; longer values come back cut short.
+        Dim strBuf As New StringBuilder(INI_STRLEN)
         Dim oFS As New FileSystemObject
         Dim strBaseFilePath As String
         ' The INI file in the program folder wins. The profile copy is read only when that file is
@@ -145,7 +144,7 @@ Module modCommon
                                                          pstrKey, _
                                                          "", _
                                                          strBuf, _
-                                                         1024, _
+                                                         INI_STRLEN, _
                                                          My.Application.Info.DirectoryPath & "\" & INI_FILENAME)
             ' A missing section or key and an empty value both return 0, so the caller cannot tell
             ' them apart.
@@ -160,7 +159,7 @@ Module modCommon
                                                          pstrKey, _
                                                          "", _
                                                          strBuf, _
-                                                         1024, _
+                                                         INI_STRLEN, _
                                                          strBaseFilePath & "\" & ECTDVALIDTOOL_FOLDER_NAME & "\" & INI_FILENAME)
             If lngStringLength <> 0 Then                '指定したセクションがある場合、
                 GetIniFileData = strBuf.ToString  '文字列を抽出
@@ -179,7 +178,7 @@ Module modCommon
                                    ByVal pfileName As String) As String
 
         Dim lngStringLength As Integer
-        Dim strBuf As New StringBuilder(1024)
+        Dim strBuf As New StringBuilder(INI_STRLEN)
         Dim oFS As New FileSystemObject
         Dim strBaseFilePath As String
 
@@ -188,7 +187,7 @@ Module modCommon
                                                          pstrKey, _
                                                          "", _
                                                          strBuf, _
-                                                         1024, _
+                                                         INI_STRLEN, _
                                                          My.Application.Info.DirectoryPath & "\" & pfileName)
             If lngStringLength <> 0 Then                '指定したセクションがある場合、
                 GetFileData = strBuf.ToString  '文字列を抽出
@@ -201,7 +200,7 @@ Module modCommon
                                                          pstrKey, _
                                                          "", _
                                                          strBuf, _
-                                                         1024, _
+                                                         INI_STRLEN, _
                                                          strBaseFilePath & "\" & ECTDVALIDTOOL_FOLDER_NAME & "\" & pfileName)
             If lngStringLength <> 0 Then                '指定したセクションがある場合、
                 GetFileData = strBuf.ToString  '文字列を抽出
